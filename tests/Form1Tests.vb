@@ -214,7 +214,7 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Public Sub MistakesShowAMessageAndLeaveTheResultAsItWas()
+    Public Sub MistakesLeaveTheResultAsItWas()
         Using form As New Form1()
             form.Show()
             Assert.False(File.Exists(Export(form, ".csv")))
