@@ -57,6 +57,11 @@ Module Ui
         Return file
     End Function
 
+    ''' <summary>Exports the clusters as CSV and checks its rows below the header.</summary>
+    Sub AssertCsv(form As Form1, ParamArray rows() As String)
+        Assert.Equal({"ClusterID,PixelCount,X,Y,Width,Height"}.Concat(rows), File.ReadAllLines(Export(form, ".csv")))
+    End Sub
+
     Function Pixel(box As PictureBox, x As Integer, y As Integer) As Color
         Return CType(box.Image, Bitmap).GetPixel(x, y)
     End Function
@@ -120,8 +125,7 @@ Public Class JobTests
             ' would be around the smallest.
             Assert.Equal(Color.Red.ToArgb(), Pixel(form.picResult, 24, 8).ToArgb())
             Assert.NotEqual(Color.Red.ToArgb(), Pixel(form.picResult, 60, 48).ToArgb())
-            Assert.Equal({"ClusterID,PixelCount,X,Y,Width,Height", "1,80,20,20,9,7", "2,6,50,20,2,1", "3,1,60,60,0,0"},
-                         File.ReadAllLines(Export(form, ".csv")))
+            AssertCsv(form, "1,80,20,20,9,7", "2,6,50,20,2,1", "3,1,60,60,0,0")
         End Using
     End Sub
 
@@ -154,7 +158,7 @@ Public Class JobTests
             Press(form.Button2)
             Assert.True(corner())
             Assert.True(labelled())
-            Assert.Equal({"ClusterID,PixelCount,X,Y,Width,Height", "1,100,20,20,9,9"}, File.ReadAllLines(Export(form, ".csv")))
+            AssertCsv(form, "1,100,20,20,9,9")
         End Using
     End Sub
 
@@ -191,8 +195,7 @@ Public Class RuleTests
                                                                                 End Sub))
             form.tbSensitivity.Value = 50
             Press(form.Button1)
-            Assert.Equal({"ClusterID,PixelCount,X,Y,Width,Height", "1,1,5,5,0,0", "2,1,10,10,0,0", "3,1,11,11,0,0"},
-                         File.ReadAllLines(Export(form, ".csv")))
+            AssertCsv(form, "1,1,5,5,0,0", "2,1,10,10,0,0", "3,1,11,11,0,0")
         End Using
     End Sub
 
@@ -208,8 +211,7 @@ Public Class RuleTests
             form.tbMinClusterSize.Value = 5
             form.tbMergeDistance.Value = 5
             Press(form.Button2)
-            Assert.Equal({"ClusterID,PixelCount,X,Y,Width,Height", "1,75,10,2,18,20", "2,25,10,27,4,4"},
-                         File.ReadAllLines(Export(form, ".csv")))
+            AssertCsv(form, "1,75,10,2,18,20", "2,25,10,27,4,4")
         End Using
     End Sub
 
