@@ -14,16 +14,20 @@ Public Class Form1
     Private Sub btnLoad1_Click(sender As Object, e As EventArgs) Handles btnLoad1.Click
         Dim ofd As New OpenFileDialog()
         If ofd.ShowDialog() = DialogResult.OK Then
+            Dim previous = bmp1
             bmp1 = New Bitmap(ofd.FileName)
             pic1.Image = bmp1
+            previous?.Dispose()
         End If
     End Sub
 
     Private Sub btnLoad2_Click(sender As Object, e As EventArgs) Handles btnLoad2.Click
         Dim ofd As New OpenFileDialog()
         If ofd.ShowDialog() = DialogResult.OK Then
+            Dim previous = bmp2
             bmp2 = New Bitmap(ofd.FileName)
             pic2.Image = bmp2
+            previous?.Dispose()
         End If
     End Sub
 
@@ -63,6 +67,7 @@ Public Class Form1
             Next
         Next
 
+        picResult.Image?.Dispose()
         picResult.Image = result
         MessageBox.Show("Differences found: " & diffCount)
     End Sub
@@ -170,7 +175,9 @@ Public Class Form1
 
                 ' Draw a number for clusters to distinguish them
                 Dim clusterColor = Color.FromArgb(255, colorRandom.Next(60, 255), colorRandom.Next(60, 255), colorRandom.Next(60, 255))
-                g.DrawEllipse(New Pen(clusterColor, 2), paddedRect)
+                Using clusterPen As New Pen(clusterColor, 2)
+                    g.DrawEllipse(clusterPen, paddedRect)
+                End Using
                 g.DrawString($"{j + 1}", labelFont, Brushes.Black, paddedRect.X, paddedRect.Y - 25)
             Next
 
@@ -185,10 +192,14 @@ Public Class Form1
 
 
                 ' Draw a bigger red circle around the biggest clusters
-                g.DrawEllipse(New Pen(Color.Red, 6), paddedRect)
+                Using redPen As New Pen(Color.Red, 6)
+                    g.DrawEllipse(redPen, paddedRect)
+                End Using
             Next
+            labelFont.Dispose()
         End Using
 
+        picResult.Image?.Dispose()
         picResult.Image = bmpResult
         MessageBox.Show($"Clusters found: {clusters.Count}. Largest two highlighted.")
     End Sub
@@ -330,11 +341,13 @@ Public Class Form1
                 ' Random.Next excludes its upper bound, so each component is from 80 to 254.
                 Dim clusterColor = Color.FromArgb(255, colorRandom.Next(80, 255), colorRandom.Next(80, 255), colorRandom.Next(80, 255))
 
-                If chkShowBoundingBoxes.Checked Then
-                    g.DrawRectangle(New Pen(clusterColor, 3), rect)
-                Else
-                    g.DrawEllipse(New Pen(clusterColor, 3), rect)
-                End If
+                Using clusterPen As New Pen(clusterColor, 3)
+                    If chkShowBoundingBoxes.Checked Then
+                        g.DrawRectangle(clusterPen, rect)
+                    Else
+                        g.DrawEllipse(clusterPen, rect)
+                    End If
+                End Using
 
                 If chkShowLabels.Checked Then
                     g.DrawString($"{j + 1}", labelFont, Brushes.Black, rect.X, rect.Y - 30)
@@ -348,14 +361,18 @@ Public Class Form1
                 ' than 6, sits just outside that cluster's coloured shape, and it is drawn
                 ' afterwards so it stays on top.
                 rect.Inflate(12, 12)
-                If chkShowBoundingBoxes.Checked Then
-                    g.DrawRectangle(New Pen(Color.Red, 6), rect)
-                Else
-                    g.DrawEllipse(New Pen(Color.Red, 6), rect)
-                End If
+                Using redPen As New Pen(Color.Red, 6)
+                    If chkShowBoundingBoxes.Checked Then
+                        g.DrawRectangle(redPen, rect)
+                    Else
+                        g.DrawEllipse(redPen, rect)
+                    End If
+                End Using
             Next
+            labelFont.Dispose()
         End Using
 
+        picResult.Image?.Dispose()
         picResult.Image = bmpResult
         MessageBox.Show($"Clusters after filtering + merging: {clusters.Count}")
     End Sub
@@ -413,6 +430,9 @@ Public Class Form1
                 ExportClustersCSV(sfd.FileName)
             Case ".xml"
                 ExportClustersXML(sfd.FileName)
+            Case Else
+                MessageBox.Show("Please choose a .json, .csv or .xml file name.")
+                Exit Sub
         End Select
 
         MessageBox.Show("Cluster export complete.")
