@@ -28,10 +28,10 @@ Partial Class Form1
         Me.btnLoad1 = New System.Windows.Forms.Button()
         Me.btnLoad2 = New System.Windows.Forms.Button()
         Me.btnCompare = New System.Windows.Forms.Button()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btnFindClusters = New System.Windows.Forms.Button()
         Me.tbSensitivity = New System.Windows.Forms.TrackBar()
         Me.lblSensitivityValue = New System.Windows.Forms.Label()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.btnFilterAndMerge = New System.Windows.Forms.Button()
         Me.tbMinClusterSize = New System.Windows.Forms.TrackBar()
         Me.lblMinClusterValue = New System.Windows.Forms.Label()
         Me.tbMergeDistance = New System.Windows.Forms.TrackBar()
@@ -107,15 +107,15 @@ Partial Class Form1
         Me.btnCompare.Text = "Find Differences"
         Me.btnCompare.UseVisualStyleBackColor = True
         '
-        'Button1
+        'btnFindClusters
         '
-        Me.Button1.AutoSize = True
-        Me.Button1.Location = New System.Drawing.Point(1034, 338)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(141, 33)
-        Me.Button1.TabIndex = 6
-        Me.Button1.Text = "Find Clusters"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnFindClusters.AutoSize = True
+        Me.btnFindClusters.Location = New System.Drawing.Point(1034, 338)
+        Me.btnFindClusters.Name = "btnFindClusters"
+        Me.btnFindClusters.Size = New System.Drawing.Size(141, 33)
+        Me.btnFindClusters.TabIndex = 6
+        Me.btnFindClusters.Text = "Find Clusters"
+        Me.btnFindClusters.UseVisualStyleBackColor = True
         '
         'tbSensitivity
         '
@@ -137,15 +137,15 @@ Partial Class Form1
         Me.lblSensitivityValue.TabIndex = 9
         Me.lblSensitivityValue.Text = "20"
         '
-        'Button2
+        'btnFilterAndMerge
         '
-        Me.Button2.AutoSize = True
-        Me.Button2.Location = New System.Drawing.Point(1034, 377)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(221, 33)
-        Me.Button2.TabIndex = 10
-        Me.Button2.Text = "with Filtering and Merging"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.btnFilterAndMerge.AutoSize = True
+        Me.btnFilterAndMerge.Location = New System.Drawing.Point(1034, 377)
+        Me.btnFilterAndMerge.Name = "btnFilterAndMerge"
+        Me.btnFilterAndMerge.Size = New System.Drawing.Size(221, 33)
+        Me.btnFilterAndMerge.TabIndex = 10
+        Me.btnFilterAndMerge.Text = "with Filtering and Merging"
+        Me.btnFilterAndMerge.UseVisualStyleBackColor = True
         '
         'tbMinClusterSize
         '
@@ -229,10 +229,10 @@ Partial Class Form1
         Me.Controls.Add(Me.tbMergeDistance)
         Me.Controls.Add(Me.lblMinClusterValue)
         Me.Controls.Add(Me.tbMinClusterSize)
-        Me.Controls.Add(Me.Button2)
+        Me.Controls.Add(Me.btnFilterAndMerge)
         Me.Controls.Add(Me.lblSensitivityValue)
         Me.Controls.Add(Me.tbSensitivity)
-        Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.btnFindClusters)
         Me.Controls.Add(Me.btnCompare)
         Me.Controls.Add(Me.btnLoad2)
         Me.Controls.Add(Me.btnLoad1)
@@ -263,10 +263,10 @@ Partial Class Form1
     Friend WithEvents btnLoad1 As Button
     Friend WithEvents btnLoad2 As Button
     Friend WithEvents btnCompare As Button
-    Friend WithEvents Button1 As Button
+    Friend WithEvents btnFindClusters As Button
     Friend WithEvents tbSensitivity As TrackBar
     Friend WithEvents lblSensitivityValue As Label
-    Friend WithEvents Button2 As Button
+    Friend WithEvents btnFilterAndMerge As Button
     Friend WithEvents tbMinClusterSize As TrackBar
     Friend WithEvents lblMinClusterValue As Label
     Friend WithEvents tbMergeDistance As TrackBar

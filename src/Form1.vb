@@ -73,7 +73,7 @@ Public Class Form1
     End Sub
 
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub btnFindClusters_Click(sender As Object, e As EventArgs) Handles btnFindClusters.Click
         If bmp1 Is Nothing OrElse bmp2 Is Nothing Then
             MessageBox.Show("Please load both images!")
             Exit Sub
@@ -210,9 +210,9 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' This works like Button1_Click but drops small clusters and merges close ones before drawing.
+    ''' This works like btnFindClusters_Click but drops small clusters and merges close ones before drawing.
     ''' </summary>
-    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub btnFilterAndMerge_Click(sender As Object, e As EventArgs) Handles btnFilterAndMerge.Click
         If bmp1 Is Nothing OrElse bmp2 Is Nothing Then
             MessageBox.Show("Please load both images!")
             Exit Sub

@@ -120,7 +120,7 @@ Public Class JobTests
         Using form As New Form1()
             form.Show()
             LoadImages(form, Png(80, 80, Color.Gray), ThreeClusters)
-            Press(form.Button1)
+            Press(form.btnFindClusters)
             ' The top of the thick red ellipse 12 pixels around the largest cluster, and where it
             ' would be around the smallest.
             Assert.Equal(Color.Red.ToArgb(), Pixel(form.picResult, 24, 8).ToArgb())
@@ -150,12 +150,12 @@ Public Class JobTests
             ' The red shape's corner at (8, 8), and the label's place above the red shape.
             Dim corner = Function() Pixel(form.picResult, 8, 8).ToArgb() = Color.Red.ToArgb()
             Dim labelled = Function() Enumerable.Range(14, 26).Any(Function(x) Enumerable.Range(0, 5).Any(Function(y) Pixel(form.picResult, x, y).ToArgb() = Color.Black.ToArgb()))
-            Press(form.Button2)
+            Press(form.btnFilterAndMerge)
             Assert.False(corner())
             Assert.False(labelled())
             form.chkShowBoundingBoxes.Checked = True
             form.chkShowLabels.Checked = True
-            Press(form.Button2)
+            Press(form.btnFilterAndMerge)
             Assert.True(corner())
             Assert.True(labelled())
             AssertCsv(form, "1,100,20,20,9,9")
@@ -167,7 +167,7 @@ Public Class JobTests
         Using form As New Form1()
             form.Show()
             LoadImages(form, Png(80, 80, Color.Gray), ThreeClusters)
-            Press(form.Button1)
+            Press(form.btnFindClusters)
             Dim csv = File.ReadAllLines(Export(form, ".csv")).Skip(1)
             Dim json = DirectCast(New Web.Script.Serialization.JavaScriptSerializer().DeserializeObject(File.ReadAllText(Export(form, ".JSON"))), Object())
             Dim xml = XElement.Load(Export(form, ".xml"))
@@ -194,7 +194,7 @@ Public Class RuleTests
                                                                                     b.SetPixel(11, 11, Color.FromArgb(255, 0, 0))
                                                                                 End Sub))
             form.tbSensitivity.Value = 50
-            Press(form.Button1)
+            Press(form.btnFindClusters)
             AssertCsv(form, "1,1,5,5,0,0", "2,1,10,10,0,0", "3,1,11,11,0,0")
         End Using
     End Sub
@@ -210,7 +210,7 @@ Public Class RuleTests
                 New Rectangle(10, 27, 5, 5), New Rectangle(16, 10, 1, 1)))
             form.tbMinClusterSize.Value = 5
             form.tbMergeDistance.Value = 5
-            Press(form.Button2)
+            Press(form.btnFilterAndMerge)
             AssertCsv(form, "1,75,10,2,18,20", "2,25,10,27,4,4")
         End Using
     End Sub
@@ -222,7 +222,7 @@ Public Class RuleTests
             Assert.False(File.Exists(Export(form, ".csv")))
             For Each secondImage In {Nothing, Png(12, 10, Color.White)}
                 If secondImage Is Nothing Then Press(form.btnLoad1, Png(10, 10, Color.Black)) Else Press(form.btnLoad2, secondImage)
-                For Each button In {form.btnCompare, form.Button1, form.Button2}
+                For Each button In {form.btnCompare, form.btnFindClusters, form.btnFilterAndMerge}
                     Press(button)
                     Assert.Null(form.picResult.Image)
                 Next
